@@ -44,7 +44,7 @@ Public Class Principal
         ' Timer1 tick, since AbrePortaCOM hands it to PortaCOM.
         CriaRichText()
         TestaConexaoConcentrador()
-        If txtCNPJ.Text = "" Then
+        If Not txtCNPJ.MaskCompleted Then
             lbMensagem.Text = "Cadastre seu CNPJ no campo abaixo e salve"
             AjustaTamanhoTela(500, 265)
             txtCNPJ.Width = 337
@@ -264,7 +264,7 @@ Public Class Principal
             client.Dispose()
 
             Dim myToken As Token = JsonConvert.DeserializeObject(Of Token)(res)
-            Return myToken.a.ToString
+            Return myToken.Token.ToString
         Catch ex As Exception
             Console.WriteLine(ex.Message())
             Return Nothing
