@@ -1,0 +1,99 @@
+' PriviNex runs in a folder of its own, where its Windows paths fall (shared/NOTES.md): "C:\JalroDor\X" is
+' a file of that name there. Mono looks for C:\JalroDor\JalroDor.exe as /JalroDor/JalroDor.exe before it
+' starts it from C:\JalroDor, so /JalroDor points at the folder, and "C:" in it at /.
+Public Class PriviNexTests
+    Inherits Teste
+
+    Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "privinex-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly PastaAnterior As String = Environment.CurrentDirectory
+    Private Ftp As Process
+
+    Public Sub New()
+        Directory.CreateDirectory(Pasta)
+        For Each arquivo In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory).Where(Function(a) a.EndsWith(".dll") OrElse a.Contains("JalroDor.exe"))
+            File.Copy(arquivo, Path.Combine(Pasta, Path.GetFileName(arquivo)))
+        Next
+        Environment.CurrentDirectory = Pasta
+        File.Copy("JalroDor.exe", "C:\JalroDor\JalroDor.exe")
+        File.Copy("JalroDor.exe.config", "C:\JalroDor\JalroDor.exe.config")
+        File.WriteAllText("C:\JalroDor\Release.txt", "3.2.8")
+        Process.Start("ln", "-sfn / C:").WaitForExit()
+        Process.Start("ln", "-sfn " & Pasta & " /JalroDor").WaitForExit()
+    End Sub
+
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
+        If Ftp IsNot Nothing Then Ftp.Kill() : Ftp.WaitForExit()
+        For Each p In Process.GetProcessesByName("JalroDor")
+            p.Kill()
+        Next
+        Process.Start("pkill", "-f JalroDor\.exe$").WaitForExit()
+        Environment.CurrentDirectory = PastaAnterior
+        File.Delete("/JalroDor")
+        Directory.Delete(Pasta, True)
+    End Sub
+
+    ' The FTP server of Principal.vb on this machine, serving version 3.2.9 with its zip.
+    Private Sub IniciaFtp()
+        Dim raiz = Directory.CreateDirectory(Path.Combine(Pasta, "ftp", "JalroDor")).FullName
+        File.WriteAllText(Path.Combine(raiz, "Release.txt"), "3.2.9")
+        Using zip = Compression.ZipFile.Open(Path.Combine(raiz, "ZALBEDOR_Leitor_3.2.9.zip"), Compression.ZipArchiveMode.Create)
+            Using escrita As New StreamWriter(zip.CreateEntry("PriviNex.exe").Open())
+                escrita.Write("PriviNex 3.2.9")
+            End Using
+        End Using
+        Ftp = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p 21 -u ftp_user@updates.example -P ""<FTP_PASSWORD>"" -d " & Path.GetDirectoryName(raiz)) With {.UseShellExecute = False})
+        Assert.True(Espera(Function()
+                               Try
+                                   Using New Net.Sockets.TcpClient("127.0.0.1", 21)
+                                   End Using
+                                   Return True
+                               Catch ex As Net.Sockets.SocketException
+                                   Return False
+                               End Try
+                           End Function))
+    End Sub
+
+    <Fact>
+    Public Sub P1_FechaLeitorCriaAtalhoEMostraProgresso()
+        File.Copy("/bin/sleep", "JalroDor")
+        Process.Start("chmod", "+x JalroDor").WaitForExit()
+        Dim leitorAberto = Process.Start(Path.Combine(Pasta, "JalroDor"), "60")
+        Dim tela As New PriviNex.Principal()
+        Assert.True(leitorAberto.WaitForExit(5000))
+        Assert.Contains("TargetPath=", File.ReadAllText(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\PriviNex.lnk"))
+        Assert.True(tela.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub P2_MesmaVersaoNaoBaixaOZip()
+        File.WriteAllText("C:\JalroDor\Release.txt", "3.2.9")
+        IniciaFtp()
+        Dim tela As New PriviNex.Principal()
+        Assert.Equal("3.2.9", File.ReadAllText("C:\JalroDor\Atualizacao\Release.txt"))
+        Assert.False(File.Exists("C:\JalroDor\Atualizacao\ZALBEDOR_Leitor_3.2.9.zip"))
+    End Sub
+
+    <Fact>
+    Public Sub P3_NovaVersaoEBaixadaEAplicada()
+        IniciaFtp()
+        Dim tela As New PriviNex.Principal()
+        Assert.True(File.Exists("C:\JalroDor\Atualizacao\ZALBEDOR_Leitor_3.2.9.zip"))
+        Assert.Equal("PriviNex 3.2.9", File.ReadAllText("C:\JalroDor\PriviNex_Update.exe"))
+        Assert.Equal("3.2.9", File.ReadAllText("C:\JalroDor\Release.txt"))
+        Assert.False(File.Exists("C:\JalroDor\Atualizacao\Release.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub P4_SemServidorIniciaOLeitorEFecha()
+        Dim tela As New PriviNex.Principal()
+        Assert.Equal("3.2.8", File.ReadAllText("C:\JalroDor\Release.txt"))
+        ' Mono names the started program after its runtime, so it is found by its command line.
+        Assert.True(Espera(Function()
+                               Dim busca = Process.Start("pgrep", "-f JalroDor\.exe$")
+                               busca.WaitForExit()
+                               Return busca.ExitCode = 0
+                           End Function))
+        Assert.True(Espera(Function() tela.IsDisposed))
+    End Sub
+End Class
