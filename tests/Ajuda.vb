@@ -7,16 +7,57 @@ Public MustInherit Class Teste
 
     Private Shared ReadOnly ConfigOriginal As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JalroDor.exe.config"))
 
+    Private Concentrador As Process
+
     Public Sub New()
         File.WriteAllText(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile, ConfigOriginal)
         JalroDor.ManutençãoDoAPPConfig.LimpaConfig()
+        File.Delete(Log)
     End Sub
 
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             f.Dispose()
         Next
+        If Concentrador IsNot Nothing Then Concentrador.Kill() : Concentrador.WaitForExit()
     End Sub
+
+    ' The concentrador stand-in on a free port, with the plate of PlacaHex registered as SN0001, and
+    ' JalroDor's settings pointing at it (or at a port where nothing answers), with the log on.
+    Public Sub IniciaConcentrador(Optional ByVal noAr As Boolean = True)
+        Dim livre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        livre.Start()
+        Dim porta = CType(livre.LocalEndpoint, Net.IPEndPoint).Port
+        livre.Stop()
+        Dim dados = Path.GetTempFileName()
+        File.WriteAllText(dados, "12,345,678/0001-90;SENHA_AQUI;ACA717E5BB62BFDD5BBFDED78C8987A;SN0001")
+        Config("CNPJ", "12345678000190", "PortaSerial", "/dev/ttyUSB9", "GeraLog", "Sim", "URLConcentrador", "http://127.0.0.1:" & porta)
+        If Not noAr Then Return
+        Concentrador = Process.Start(New ProcessStartInfo("mono", "Concentrador.exe " & porta & " " & dados) With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        Assert.True(Espera(Function()
+                               Try
+                                   Using cliente As New Net.WebClient()
+                                       cliente.DownloadString("http://127.0.0.1:" & porta & "/api/placa/testaconexao")
+                                   End Using
+                                   Return True
+                               Catch ex As Net.WebException
+                                   Return False
+                               End Try
+                           End Function))
+    End Sub
+
+    ' A plate QR code of 94 bytes (0 to 93), whose hash is registered by IniciaConcentrador.
+    Public Shared ReadOnly PlacaHex As String = String.Concat(Enumerable.Range(0, 94).Select(Function(b) b.ToString("X2")))
+
+    ' Hands hex text to the form as FuncoesPortaCOM does with what the port reads.
+    Public Shared Sub Le(ByVal tela As JalroDor.Principal, ByVal hex As String)
+        JalroDor.FuncoesPortaCOM.sLeitura &= hex
+        CType(Campo(tela, "rtbLeituraCOM"), RichTextBox).AppendText(hex)
+    End Sub
+
+    Public Shared Function LeLog() As String
+        Return If(File.Exists(Log), File.ReadAllText(Log), "")
+    End Function
 
     Public Shared Sub Config(ParamArray pares As String())
         For i = 0 To pares.Length - 1 Step 2

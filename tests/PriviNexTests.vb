@@ -57,7 +57,6 @@ Public Class PriviNexTests
     <Fact>
     Public Sub P1_FechaLeitorCriaAtalhoEMostraProgresso()
         File.Copy("/bin/sleep", "JalroDor")
-        Process.Start("chmod", "+x JalroDor").WaitForExit()
         Dim leitorAberto = Process.Start(Path.Combine(Pasta, "JalroDor"), "60")
         Dim tela As New PriviNex.Principal()
         Assert.True(leitorAberto.WaitForExit(5000))
