@@ -8,11 +8,16 @@ Public MustInherit Class Teste
     Private Shared ReadOnly ConfigOriginal As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JalroDor.exe.config"))
 
     Private Concentrador As Process
+    ' Each test runs in a folder of its own, where the programs' Windows paths fall (shared/NOTES.md).
+    Protected ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "teste-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly PastaAnterior As String = Environment.CurrentDirectory
 
     Public Sub New()
         File.WriteAllText(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile, ConfigOriginal)
         JalroDor.ManutençãoDoAPPConfig.LimpaConfig()
         File.Delete(Log)
+        Directory.CreateDirectory(Pasta)
+        Environment.CurrentDirectory = Pasta
     End Sub
 
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
@@ -20,6 +25,8 @@ Public MustInherit Class Teste
             f.Dispose()
         Next
         If Concentrador IsNot Nothing Then Concentrador.Kill() : Concentrador.WaitForExit()
+        Environment.CurrentDirectory = PastaAnterior
+        Directory.Delete(Pasta, True)
     End Sub
 
     ' The concentrador stand-in on a free port, with the plate of PlacaHex registered as SN0001, and

@@ -62,6 +62,17 @@ Public Class LinhaSerialTests
     End Sub
 
     <Fact>
+    Public Sub J9_BandejaComLeitorEServidorConectados()
+        Dim scanner = AbreLinha("ttyUSB0")
+        IniciaConcentrador()
+        Config("PortaSerial", "/dev/ttyUSB0")
+        Dim tela = Conecta(scanner)
+        Assert.True(Espera(Function() Not tela.Visible))
+        Chama(tela, "NotifyIcon1_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.True(tela.Visible)
+    End Sub
+
+    <Fact>
     Public Sub J7_PlacaLidaNaLinhaChegaAoConcentrador()
         Dim scanner = AbreLinha("ttyUSB0")
         IniciaConcentrador()

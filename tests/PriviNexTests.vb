@@ -1,19 +1,15 @@
-' PriviNex runs in a folder of its own, where its Windows paths fall (shared/NOTES.md): "C:\JalroDor\X" is
-' a file of that name there. Mono looks for C:\JalroDor\JalroDor.exe as /JalroDor/JalroDor.exe before it
-' starts it from C:\JalroDor, so /JalroDor points at the folder, and "C:" in it at /.
+' PriviNex runs in the test's folder, with JalroDor installed there: "C:\JalroDor\X" is a file of that
+' name. Mono looks for C:\JalroDor\JalroDor.exe as /JalroDor/JalroDor.exe before it starts it from
+' C:\JalroDor, so /JalroDor points at the folder, and "C:" in it at /.
 Public Class PriviNexTests
     Inherits Teste
 
-    Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "privinex-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly PastaAnterior As String = Environment.CurrentDirectory
     Private Ftp As Process
 
     Public Sub New()
-        Directory.CreateDirectory(Pasta)
         For Each arquivo In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory).Where(Function(a) a.EndsWith(".dll") OrElse a.Contains("JalroDor.exe"))
             File.Copy(arquivo, Path.Combine(Pasta, Path.GetFileName(arquivo)))
         Next
-        Environment.CurrentDirectory = Pasta
         File.Copy("JalroDor.exe", "C:\JalroDor\JalroDor.exe")
         File.Copy("JalroDor.exe.config", "C:\JalroDor\JalroDor.exe.config")
         File.WriteAllText("C:\JalroDor\Release.txt", "3.2.8")
@@ -22,15 +18,14 @@ Public Class PriviNexTests
     End Sub
 
     Public Overrides Sub Dispose()
-        MyBase.Dispose()
         If Ftp IsNot Nothing Then Ftp.Kill() : Ftp.WaitForExit()
         For Each p In Process.GetProcessesByName("JalroDor")
             p.Kill()
         Next
         Process.Start("pkill", "-f JalroDor\.exe$").WaitForExit()
-        Environment.CurrentDirectory = PastaAnterior
         File.Delete("/JalroDor")
-        Directory.Delete(Pasta, True)
+        File.Delete("C:")
+        MyBase.Dispose()
     End Sub
 
     ' The FTP server of Principal.vb on this machine, serving version 3.2.9 with its zip.
