@@ -4,6 +4,7 @@ Public Class LinhaSerialTests
     Inherits Teste
 
     Private ReadOnly Linhas As New List(Of Process)
+    Private ReadOnly Portas As New List(Of String)
 
     Public Overrides Sub Dispose()
         JalroDor.FuncoesPortaCOM.sLeitura = ""
@@ -12,17 +13,22 @@ Public Class LinhaSerialTests
             linha.Kill()
             linha.WaitForExit()
         Next
+        ' A killed socat leaves its links behind.
+        For Each porta In Portas
+            File.Delete(porta)
+        Next
     End Sub
 
     ' Links one end as /dev/<porta>; gives the path of the scanner's end.
     Private Function AbreLinha(ByVal porta As String) As String
-        Dim scanner = Path.Combine(Path.GetTempPath(), "scanner-" & porta)
+        Dim scanner = Path.Combine(Pasta, "scanner-" & porta)
+        Portas.Add("/dev/" & porta)
         Linhas.Add(Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=/dev/" & porta & " pty,raw,echo=0,link=" & scanner) With {.UseShellExecute = False}))
         Assert.True(Espera(Function() File.Exists("/dev/" & porta) AndAlso File.Exists(scanner)))
         Return scanner
     End Function
 
-    Private Function Conecta(ByVal scanner As String) As JalroDor.Principal
+    Private Function Conecta() As JalroDor.Principal
         Dim tela As New JalroDor.Principal()
         tela.Show()
         Assert.True(Espera(Function() tela.lbStatusLeitor.Text = "Conectado"))
@@ -53,7 +59,7 @@ Public Class LinhaSerialTests
         Dim scanner = AbreLinha("ttyUSB0")
         IniciaConcentrador(noAr:=False)
         Config("PortaSerial", "/dev/ttyUSB0")
-        Conecta(scanner)
+        Conecta()
         Escreve(scanner, Text.Encoding.ASCII.GetBytes("ABC123" & vbCr))
         Assert.True(Espera(Function() LeLog().Contains("DigitaDado - For Each - ABC123")))
         Escreve(scanner, Text.Encoding.ASCII.GetBytes("AB(1" & vbCr))
@@ -66,7 +72,7 @@ Public Class LinhaSerialTests
         Dim scanner = AbreLinha("ttyUSB0")
         IniciaConcentrador()
         Config("PortaSerial", "/dev/ttyUSB0")
-        Dim tela = Conecta(scanner)
+        Dim tela = Conecta()
         Assert.True(Espera(Function() Not tela.Visible))
         Chama(tela, "NotifyIcon1_MouseDoubleClick", Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
         Assert.True(tela.Visible)
@@ -77,7 +83,7 @@ Public Class LinhaSerialTests
         Dim scanner = AbreLinha("ttyUSB0")
         IniciaConcentrador()
         Config("PortaSerial", "/dev/ttyUSB0")
-        Conecta(scanner)
+        Conecta()
         Escreve(scanner, Enumerable.Range(0, 94).Select(Function(b) CByte(b)).ToArray())
         Assert.True(Espera(Function() LeLog().Contains("DigitaDado - For Each - SN0001")))
     End Sub
