@@ -36,7 +36,7 @@ Public MustInherit Class Teste
         livre.Start()
         Dim porta = CType(livre.LocalEndpoint, Net.IPEndPoint).Port
         livre.Stop()
-        Dim dados = Path.GetTempFileName()
+        Dim dados = Path.Combine(Pasta, "placas.txt")
         File.WriteAllText(dados, "12,345,678/0001-90;SENHA_AQUI;ACA717E5BB62BFDD5BBFDED78C8987A;SN0001")
         Config("CNPJ", "12345678000190", "PortaSerial", "/dev/ttyUSB9", "GeraLog", "Sim", "URLConcentrador", "http://127.0.0.1:" & porta)
         If Not noAr Then Return
