@@ -8,6 +8,7 @@ Public MustInherit Class Teste
     Private Shared ReadOnly ConfigOriginal As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JalroDor.exe.config"))
 
     Private Concentrador As Process
+    Private ReadOnly Copias As New List(Of Process)
     ' Each test runs in a folder of its own, where the programs' Windows paths fall (shared/NOTES.md).
     Protected ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "teste-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly PastaAnterior As String = Environment.CurrentDirectory
@@ -25,6 +26,9 @@ Public MustInherit Class Teste
             f.Dispose()
         Next
         If Concentrador IsNot Nothing Then Concentrador.Kill() : Concentrador.WaitForExit()
+        For Each copia In Copias.Where(Function(c) Not c.HasExited)
+            copia.Kill()
+        Next
         Environment.CurrentDirectory = PastaAnterior
         Directory.Delete(Pasta, True)
     End Sub
@@ -41,17 +45,29 @@ Public MustInherit Class Teste
         Config("CNPJ", "12345678000190", "PortaSerial", "/dev/ttyUSB9", "GeraLog", "Sim", "URLConcentrador", "http://127.0.0.1:" & porta)
         If Not noAr Then Return
         Concentrador = Process.Start(New ProcessStartInfo("mono", "Concentrador.exe " & porta & " " & dados) With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        EsperaServidor(porta)
+    End Sub
+
+    ' Waits until a server listens on that port of this machine.
+    Public Shared Sub EsperaServidor(ByVal porta As Integer)
         Assert.True(Espera(Function()
                                Try
-                                   Using cliente As New Net.WebClient()
-                                       cliente.DownloadString("http://127.0.0.1:" & porta & "/api/placa/testaconexao")
+                                   Using New Net.Sockets.TcpClient("127.0.0.1", porta)
                                    End Using
                                    Return True
-                               Catch ex As Net.WebException
+                               Catch ex As Net.Sockets.SocketException
                                    Return False
                                End Try
                            End Function))
     End Sub
+
+    ' Starts running processes named nome (copies of /bin/sleep), ended with the test.
+    Public Function Processos(ByVal nome As String, ByVal quantos As Integer) As Process()
+        File.Copy("/bin/sleep", Path.Combine(Pasta, nome), True)
+        Dim novos = Enumerable.Range(1, quantos).Select(Function(i) Process.Start(Path.Combine(Pasta, nome), "60")).ToArray()
+        Copias.AddRange(novos)
+        Return novos
+    End Function
 
     ' A plate QR code of 94 bytes (0 to 93), whose hash is registered by IniciaConcentrador.
     Public Shared ReadOnly PlacaHex As String = String.Concat(Enumerable.Range(0, 94).Select(Function(b) b.ToString("X2")))

@@ -57,21 +57,14 @@ Public Class JalroDorTests
 
     <Fact>
     Public Sub J10_SegundaCopiaFechaSalvoSePermitido()
-        File.Copy("/bin/sleep", "JalroDor")
-        Dim copias = {Process.Start(Path.Combine(Pasta, "JalroDor"), "30"), Process.Start(Path.Combine(Pasta, "JalroDor"), "30")}
-        Try
-            Dim mensagem = FechaMensagem()
-            Dim tela As New JalroDor.Principal()
-            Assert.Equal("O programa já está aberto", mensagem.Result)
-            tela.Show()
-            Assert.True(Espera(Function() tela.IsDisposed))
-            Config("PermiteExecutarNovamente", "Sim")
-            Assert.False(New JalroDor.Principal().TimerClose.Enabled)
-        Finally
-            For Each copia In copias
-                copia.Kill()
-            Next
-        End Try
+        Processos("JalroDor", 2)
+        Dim mensagem = FechaMensagem()
+        Dim tela As New JalroDor.Principal()
+        Assert.Equal("O programa já está aberto", mensagem.Result)
+        tela.Show()
+        Assert.True(Espera(Function() tela.IsDisposed))
+        Config("PermiteExecutarNovamente", "Sim")
+        Assert.False(New JalroDor.Principal().TimerClose.Enabled)
     End Sub
 
     <Fact>

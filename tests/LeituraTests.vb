@@ -40,16 +40,8 @@ Public Class LeituraTests
     <Fact>
     Public Sub J14_AreaDeTrabalhoRemotaDigitaPorSendString()
         IniciaConcentrador()
-        Dim mstsc = Path.Combine(Path.GetTempPath(), "mstsc")
-        File.Copy("/bin/sleep", mstsc, True)
-        Dim sessoes = {Process.Start(mstsc, "30"), Process.Start(mstsc, "30")}
-        Try
-            Le(New JalroDor.Principal(), PlacaHex)
-            Assert.Contains("DigitaDado - MSTSC - SN0001", LeLog())
-        Finally
-            For Each sessao In sessoes
-                sessao.Kill()
-            Next
-        End Try
+        Processos("mstsc", 2)
+        Le(New JalroDor.Principal(), PlacaHex)
+        Assert.Contains("DigitaDado - MSTSC - SN0001", LeLog())
     End Sub
 End Class

@@ -19,9 +19,6 @@ Public Class PriviNexTests
 
     Public Overrides Sub Dispose()
         If Ftp IsNot Nothing Then Ftp.Kill() : Ftp.WaitForExit()
-        For Each p In Process.GetProcessesByName("JalroDor")
-            p.Kill()
-        Next
         Process.Start("pkill", "-f JalroDor\.exe$").WaitForExit()
         File.Delete("/JalroDor")
         File.Delete("C:")
@@ -38,21 +35,12 @@ Public Class PriviNexTests
             End Using
         End Using
         Ftp = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p 21 -u ftp_user@updates.example -P ""<FTP_PASSWORD>"" -d " & Path.GetDirectoryName(raiz)) With {.UseShellExecute = False})
-        Assert.True(Espera(Function()
-                               Try
-                                   Using New Net.Sockets.TcpClient("127.0.0.1", 21)
-                                   End Using
-                                   Return True
-                               Catch ex As Net.Sockets.SocketException
-                                   Return False
-                               End Try
-                           End Function))
+        EsperaServidor(21)
     End Sub
 
     <Fact>
     Public Sub P1_FechaLeitorCriaAtalhoEMostraProgresso()
-        File.Copy("/bin/sleep", "JalroDor")
-        Dim leitorAberto = Process.Start(Path.Combine(Pasta, "JalroDor"), "60")
+        Dim leitorAberto = Processos("JalroDor", 1)(0)
         Dim tela As New PriviNex.Principal()
         Assert.True(leitorAberto.WaitForExit(5000))
         Assert.Contains("TargetPath=", File.ReadAllText(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\PriviNex.lnk"))
