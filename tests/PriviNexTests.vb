@@ -67,15 +67,24 @@ Public Class PriviNexTests
     End Sub
 
     <Fact>
-    Public Sub P4_SemServidorIniciaOLeitorEFecha()
+    Public Sub P4_SemServidorOuSemZipIniciaOLeitorEFecha()
+        ' Mono names the started program after its runtime, so it is found by its command line.
+        Dim leitorIniciado = Function()
+                                 Dim busca = Process.Start("pgrep", "-f JalroDor\.exe$")
+                                 busca.WaitForExit()
+                                 Return busca.ExitCode = 0
+                             End Function
         Dim tela As New PriviNex.Principal()
         Assert.Equal("3.2.8", File.ReadAllText("C:\JalroDor\Release.txt"))
-        ' Mono names the started program after its runtime, so it is found by its command line.
-        Assert.True(Espera(Function()
-                               Dim busca = Process.Start("pgrep", "-f JalroDor\.exe$")
-                               busca.WaitForExit()
-                               Return busca.ExitCode = 0
-                           End Function))
+        Assert.True(Espera(leitorIniciado))
         Assert.True(Espera(Function() tela.IsDisposed))
+        ' A new version whose zip is missing on the server: nothing is updated, the reader still starts.
+        Process.Start("pkill", "-f JalroDor\.exe$").WaitForExit()
+        IniciaFtp()
+        File.Delete(Path.Combine(Pasta, "ftp", "JalroDor", "ZALBEDOR_Leitor_3.2.9.zip"))
+        tela = New PriviNex.Principal()
+        Assert.True(Espera(leitorIniciado))
+        Assert.Equal("3.2.8", File.ReadAllText("C:\JalroDor\Release.txt"))
+        Assert.False(File.Exists("C:\JalroDor\Atualizacao\Release.txt"))
     End Sub
 End Class

@@ -102,6 +102,12 @@ Public Class Principal
             Return Atualizar
         Catch ex As ArgumentException
             Return False
+        Catch ex As SessionException
+            ' A failed transfer leaves no new Release.txt behind, so the installed version stays and
+            ' the next start tries again.
+            If File.Exists("C:\JalroDor\Atualizacao\Release.txt") Then File.Delete("C:\JalroDor\Atualizacao\Release.txt")
+            If File.Exists("C:\ZALBEDOR_Biometria\Atualizacao\Release.txt") Then File.Delete("C:\ZALBEDOR_Biometria\Atualizacao\Release.txt")
+            Return False
         End Try
     End Function
 

@@ -22,6 +22,14 @@ Public Class TransferOptions
     Public Property TransferMode As TransferMode
 End Class
 
+Public Class SessionException
+    Inherits Exception
+
+    Public Sub New(ByVal message As String, ByVal innerException As Exception)
+        MyBase.New(message, innerException)
+    End Sub
+End Class
+
 Public Class TransferOperationResult
     Friend Property Erro As Exception
 
@@ -41,7 +49,8 @@ Public Class Session
         Pedido("/", WebRequestMethods.Ftp.ListDirectory).GetResponse().Close()
     End Sub
 
-    ' Downloads the remote file into localPath, a folder path ending in its separator.
+    ' Downloads the remote file into localPath, a folder path ending in its separator; Check throws a
+    ' failed transfer as a SessionException.
     Public Function GetFiles(ByVal remotePath As String, ByVal localPath As String, ByVal remove As Boolean, ByVal options As TransferOptions) As TransferOperationResult
         Dim resultado As New TransferOperationResult
         Try
@@ -51,7 +60,7 @@ Public Class Session
                 origem.CopyTo(destino)
             End Using
         Catch ex As Exception
-            resultado.Erro = ex
+            resultado.Erro = New SessionException(ex.Message, ex)
         End Try
         Return resultado
     End Function
