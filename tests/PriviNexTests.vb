@@ -21,6 +21,7 @@ Public Class PriviNexTests
         If Ftp IsNot Nothing Then Ftp.Kill() : Ftp.WaitForExit()
         Process.Start("pkill", "-f JalroDor\.exe$").WaitForExit()
         File.Delete("/JalroDor")
+        File.Delete("/Zalbedor_Biometria")
         File.Delete("C:")
         MyBase.Dispose()
     End Sub
@@ -51,9 +52,21 @@ Public Class PriviNexTests
     Public Sub P2_MesmaVersaoNaoBaixaOZip()
         File.WriteAllText("C:\JalroDor\Release.txt", "3.2.9")
         IniciaFtp()
+        ' The biometrics programs installed at the same version as the server's: the self-host, closed
+        ' at the start, is started again (a script that leaves a file, found through /Zalbedor_Biometria).
+        File.WriteAllText("C:\Zalbedor_Biometria\Zalbedor_Biometria\ZALBEDOR_Biometria.exe", "")
+        File.WriteAllText("C:\Zalbedor_Biometria\Zalbedor_BiometriaSelfHost\SelfHost_WebApi.exe", "")
+        File.WriteAllText("C:\Zalbedor_Biometria\Release.txt", "1.0.5")
+        File.WriteAllText(Directory.CreateDirectory(Path.Combine(Pasta, "ftp", "ZALBEDOR_Biometria")).FullName & "/Release.txt", "1.0.5")
+        Dim selfHost = Directory.CreateDirectory(Path.Combine(Pasta, "Zalbedor_BiometriaSelfHost")).FullName
+        File.WriteAllText(selfHost & "/SelfHost_WebApi.exe", "#!/bin/sh" & vbLf & "touch iniciado" & vbLf)
+        Process.Start("chmod", "+x " & selfHost & "/SelfHost_WebApi.exe").WaitForExit()
+        Process.Start("ln", "-sfn " & Pasta & " /Zalbedor_Biometria").WaitForExit()
         Dim tela As New PriviNex.Principal()
         Assert.Equal("3.2.9", File.ReadAllText("C:\JalroDor\Atualizacao\Release.txt"))
         Assert.False(File.Exists("C:\JalroDor\Atualizacao\ZALBEDOR_Leitor_3.2.9.zip"))
+        Assert.False(File.Exists("C:\ZALBEDOR_Biometria\Atualizacao\ZALBEDOR_Biometria_1.0.5.zip"))
+        Assert.True(Espera(Function() File.Exists(selfHost & "/iniciado")))
     End Sub
 
     <Fact>

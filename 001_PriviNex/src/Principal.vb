@@ -67,7 +67,7 @@ Public Class Principal
         'Inicia os programas
         Try
             If File.Exists("C:\JalroDor\JalroDor.exe") Then IniciaProgramaLeitor()
-            If AtualizaAppBiometria Then IniciaProgramaBiometria()
+            If File.Exists("C:\Zalbedor_Biometria\Zalbedor_BiometriaSelfHost\SelfHost_WebApi.exe") Then IniciaProgramaBiometria()
         Catch ex As ArgumentException
         End Try
 
@@ -157,6 +157,7 @@ Public Class Principal
                     entry.ExtractToFile("C:\JalroDor\PriviNex_Update.exe", True)
                 ElseIf Not destinationPath.EndsWith(Path.DirectorySeparatorChar.ToString(), StringComparison.Ordinal) Then
                     If destinationPath.StartsWith(extractPath, StringComparison.Ordinal) Then
+                        Directory.CreateDirectory(Path.GetDirectoryName(destinationPath))
                         entry.ExtractToFile(destinationPath, True)
                     End If
                 End If
@@ -171,6 +172,7 @@ Public Class Principal
                 Dim destinationPath As String = Path.GetFullPath(Path.Combine(extractPath, entry.FullName))
                 If Not destinationPath.EndsWith(Path.DirectorySeparatorChar.ToString(), StringComparison.Ordinal) Then
                     If destinationPath.StartsWith(extractPath, StringComparison.Ordinal) Then
+                        Directory.CreateDirectory(Path.GetDirectoryName(destinationPath))
                         entry.ExtractToFile(destinationPath, True)
                     End If
                 End If
