@@ -23,12 +23,18 @@ Public Class LeituraTests
     End Sub
 
     <Fact>
-    Public Sub J7_PlacaNaoEncontradaOuSemServidor()
+    Public Sub J7_PlacaNaoEncontradaFalhaOuSemServidor()
         IniciaConcentrador()
         Dim tela As New JalroDor.Principal()
         Dim mensagem = FechaMensagem()
         Le(tela, PlacaHex.Substring(2) & "5E")
         Assert.Equal("Numero Serial não encontrado!", mensagem.Result)
+        ' A CNPJ the server gives no token for: the failed request has its own message.
+        Config("CNPJ", "98765432000110")
+        tela = New JalroDor.Principal()
+        mensagem = FechaMensagem()
+        Le(tela, PlacaHex)
+        Assert.Equal("Erro na consulta da placa no servidor!", mensagem.Result)
         IniciaConcentrador(noAr:=False)
         tela = New JalroDor.Principal()
         mensagem = FechaMensagem()

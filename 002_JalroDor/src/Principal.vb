@@ -239,13 +239,14 @@ Public Class Principal
                     Dim reader = New IO.StreamReader(ex.Response.GetResponseStream())
                     Dim responseBody = reader.ReadToEnd
                     sRetornoJson = responseBody
+                    ex.Response.Close()
                 End If
-                ' Callers treat any non-empty return as a serial number, so this text, and the
-                ' token message below, is what reaches DigitaDado.
-                Return "Erro ao tentar consultar o Numero de Serial"
+                ' This failure, and the token one below, goes on to DecodificaPlaca's catch, which
+                ' shows the error box, so no error text is typed as a serial number.
+                Throw New Exception("Erro ao tentar consultar o Numero de Serial", ex)
             End Try
         Else
-            Return "Não foi gerado Token"
+            Throw New Exception("Não foi gerado Token")
         End If
     End Function
 
