@@ -46,7 +46,7 @@ Public Class LeituraTests
     <Fact>
     Public Sub J14_AreaDeTrabalhoRemotaDigitaPorSendString()
         IniciaConcentrador()
-        Processos("mstsc", 2)
+        Processos("mstsc", 1)
         Le(New JalroDor.Principal(), PlacaHex)
         Assert.Contains("DigitaDado - MSTSC - SN0001", LeLog())
     End Sub

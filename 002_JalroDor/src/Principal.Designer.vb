@@ -166,7 +166,7 @@ Partial Class Principal
         'cbBaudRate
         '
         Me.cbBaudRate.FormattingEnabled = True
-        Me.cbBaudRate.Items.AddRange(New Object() {"300", "600", "1200", "2400", "4800", "9600", "14400", "28800", "36000", "115000"})
+        Me.cbBaudRate.Items.AddRange(New Object() {"300", "600", "1200", "2400", "4800", "9600", "14400", "28800", "36000", "115200"})
         Me.cbBaudRate.Location = New System.Drawing.Point(238, 229)
         Me.cbBaudRate.Name = "cbBaudRate"
         Me.cbBaudRate.Size = New System.Drawing.Size(76, 21)

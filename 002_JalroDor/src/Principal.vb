@@ -296,14 +296,15 @@ Public Class Principal
             Dim processList As Process() = Process.GetProcessesByName("mstsc")
             ' A value is typed only if every character matches the pattern. Otherwise it is logged
             ' and dropped.
-            If processList.Count > 1 Then
+            If processList.Count > 0 Then
                 AdicionaLog("DigitaDado - MSTSC - " + sValor)
                 objDigita.SendString(sValor)
             Else
                 AdicionaLog("DigitaDado - For Each - " + sValor)
 
                 For Each c As Char In sValor
-                    SendKeys.Send(c)
+                    ' SendKeys reads these characters as commands, so each is sent between braces.
+                    SendKeys.Send(If("+^%~(){}".Contains(c), "{" & c & "}", c.ToString))
                 Next
             End If
 
@@ -647,7 +648,7 @@ Public Class Principal
 
             ' Unlike Possui_0D0A, this path also strips a 0A0D ending. For example, "41420D"
             ' becomes "AB" before typing.
-            If Mid(sStringHexa, sStringHexa.Length - 1, 2) = "0D" Then
+            If Mid(sStringHexa, sStringHexa.Length - 1, 2) = "0D" AndAlso Not sStringHexa.EndsWith("0A0D") Then
                 sRetorno = HexToString(Mid(sStringHexa, 1, sStringHexa.Length - 2))
             ElseIf Mid(sStringHexa, sStringHexa.Length - 3, 4) = "0A0D" OrElse Mid(sStringHexa, sStringHexa.Length - 3, 4) = "0D0A" Then
                 sRetorno = HexToString(Mid(sStringHexa, 1, sStringHexa.Length - 4))
