@@ -303,8 +303,7 @@ Public Class Principal
                 AdicionaLog("DigitaDado - For Each - " + sValor)
 
                 For Each c As Char In sValor
-                    ' SendKeys reads these characters as commands, so each is sent between braces.
-                    SendKeys.Send(If("+^%~(){}".Contains(c), "{" & c & "}", c.ToString))
+                    SendKeys.Send(DigitacaoDados.Tecla(c))
                 Next
             End If
 
