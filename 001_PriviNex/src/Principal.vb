@@ -49,19 +49,19 @@ Public Class Principal
             If AtualizaAppBiometria AndAlso File.Exists("C:\Zalbedor_Biometria\Release.txt") Then VersaoBiometriaAtual = RetornaVersao("C:\Zalbedor_Biometria\Release.txt")
 
             If BaixaArquivoFTP() Then
-                AtualizaBarraPrograsso(0, "Atualizando arquivos... Aguarde!")
+                AtualizaBarraProgresso(0, "Atualizando arquivos... Aguarde!")
 
                 If AtualizaLeitorQRCode Then DescompactarLeitor()
                 If AtualizaAppBiometria Then DescompactarBiometria()
             Else
-                AtualizaBarraPrograsso(0)
+                AtualizaBarraProgresso(0)
             End If
 
             'Move arquivo de Release pra pasta principal
             If AtualizaLeitorQRCode Then MoveArquivoRelease("JalroDor")
             If AtualizaAppBiometria Then MoveArquivoRelease("ZALBEDOR_Biometria")
 
-            AtualizaBarraPrograsso(BarraProgresso.Value, "Iniciando programas...")
+            AtualizaBarraProgresso(BarraProgresso.Value, "Iniciando programas...")
         End If
 
         'Inicia os programas
@@ -85,7 +85,7 @@ Public Class Principal
                                                           .UserName = Usuario,
                                                           .Password = Senha}
 
-            AtualizaBarraPrograsso(0, "Verificando versões...")
+            AtualizaBarraProgresso(0, "Verificando versões...")
             Using session = New Session
                 Try
                     session.Open(sessionOptions)
@@ -141,7 +141,7 @@ Public Class Principal
 
     Private Function RetornaVersao(ByVal txt As String) As String
         Dim linhas As String() = File.ReadAllLines(txt)
-        If (Trim(linhas(0)).Length() = 4) Then
+        If Trim(linhas(0)).Length = 4 Then
             Return linhas(0).Substring(0, 4)
         End If
 
@@ -202,7 +202,7 @@ Public Class Principal
         Return InternetGetConnectedState(desc, 0)
     End Function
 
-    Private Sub AtualizaBarraPrograsso(ByVal Progresso As Integer, Optional ByVal Mensagem As String = "")
+    Private Sub AtualizaBarraProgresso(ByVal Progresso As Integer, Optional ByVal Mensagem As String = "")
         If Mensagem <> "" Then lbStatus.Text = Mensagem
 
         BarraProgresso.Value = Progresso
@@ -227,7 +227,7 @@ Public Class Principal
 
         VersaoLeitorFTP = RetornaVersao("C:\JalroDor\Atualizacao\Release.txt")
         If VersaoLeitorFTP <> VersaoLeitorAtual Then
-            AtualizaBarraPrograsso(0, "Baixando versão " & VersaoLeitorFTP & "...")
+            AtualizaBarraProgresso(0, "Baixando versão " & VersaoLeitorFTP & "...")
             transferResult = session.GetFiles(
                 "/JalroDor/ZALBEDOR_Leitor_" & VersaoLeitorFTP & ".zip", "C:\JalroDor\Atualizacao\", False,
                 transferOptions)
@@ -248,7 +248,7 @@ Public Class Principal
 
         VersaoBiometriaFTP = RetornaVersao("C:\ZALBEDOR_Biometria\Atualizacao\Release.txt")
         If VersaoBiometriaFTP <> VersaoBiometriaAtual Then
-            AtualizaBarraPrograsso(0, "Baixando versão " & VersaoBiometriaFTP & "...")
+            AtualizaBarraProgresso(0, "Baixando versão " & VersaoBiometriaFTP & "...")
             transferResult = session.GetFiles(
                 "/ZALBEDOR_Biometria/ZALBEDOR_Biometria_" & VersaoBiometriaFTP & ".zip", "C:\ZALBEDOR_Biometria\Atualizacao\", False,
                 transferOptions)
