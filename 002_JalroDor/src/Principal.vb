@@ -1,7 +1,5 @@
 Imports System.ComponentModel
-Imports Newtonsoft
 Imports Newtonsoft.Json
-Imports IWshRuntimeLibrary
 Imports System.IO
 
 
@@ -78,7 +76,6 @@ Public Class Principal
 
     Private Sub DeletaAtalhoInicializacao()
         Try
-            Dim wsh As New WshShell
             Dim sStartFolder As String
 
             sStartFolder = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Startup)
