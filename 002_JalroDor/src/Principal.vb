@@ -99,7 +99,7 @@ Public Class Principal
 
     Private Sub AbrePortaCOM()
         ' Timer ticks can repeat, so the port is opened only when it is not already marked open.
-        If Not IsPortOpen = True Then
+        If Not IsPortOpen Then
             PortaCOM.Parity = cbParity.Text
             PortaCOM.StopBits = cbStopBits.Text
             PortaCOM.DataBits = cbDataBits.Text
@@ -219,7 +219,7 @@ Public Class Principal
                 objBytes = client.UploadData(Uri + "ConsultaNumeroSerialPorHash", "post", sJsonBytes)
                 sRetornoJson = System.Text.Encoding.UTF8.GetString(objBytes)
 
-                Dim lstPlacas As New List(Of RetornoConcentrador)
+                Dim lstPlacas As List(Of RetornoConcentrador)
                 ' A JSON body of null makes ToList throw. Only WebException is caught here, so
                 ' DecodificaPlaca's catch shows the error box.
                 lstPlacas = JsonConvert.DeserializeObject(Of RetornoConcentrador())(sRetornoJson).ToList
@@ -234,8 +234,7 @@ Public Class Principal
             Catch ex As System.Net.WebException
                 If (ex.Response IsNot Nothing) Then
                     Dim reader = New IO.StreamReader(ex.Response.GetResponseStream())
-                    Dim responseBody = reader.ReadToEnd
-                    sRetornoJson = responseBody
+                    sRetornoJson = reader.ReadToEnd
                     ex.Response.Close()
                 End If
                 ' This failure, and the token one below, goes on to DecodificaPlaca's catch, which
@@ -262,7 +261,7 @@ Public Class Principal
             client.Dispose()
 
             Dim myToken As Token = JsonConvert.DeserializeObject(Of Token)(res)
-            Return myToken.Token.ToString
+            Return myToken.Token
         Catch ex As Exception
             Console.WriteLine(ex.Message())
             Return Nothing
@@ -378,9 +377,8 @@ Public Class Principal
 
         sRetorno = HexToString(sHex)
 
-        Dim Carac() As Char = sRetorno.ToCharArray()
         ' The first four digits must lie strictly between 1800 and 3000.
-        ValidaRenavam = IsNumeric(sRetorno) AndAlso Mid(New String(Carac), 1, 4) > 1800 AndAlso Mid(New String(Carac), 1, 4) < 3000
+        ValidaRenavam = IsNumeric(sRetorno) AndAlso Mid(sRetorno, 1, 4) > 1800 AndAlso Mid(sRetorno, 1, 4) < 3000
     End Function
 
     Private Function ValidaLote(ByVal sHex As String) As Boolean
@@ -411,7 +409,7 @@ Public Class Principal
     Private Function TestaConexao() As Boolean
         Dim clienteWeb As New System.Net.WebClient
         Try
-            Dim result As Byte() = clienteWeb.DownloadData(Uri & "testaconexao")
+            clienteWeb.DownloadData(Uri & "testaconexao")
             clienteWeb.Dispose()
             Return True
         Catch ex As Exception
@@ -555,8 +553,8 @@ Public Class Principal
         cbStopBits.SelectedIndex = System.Configuration.ConfigurationSettings.AppSettings.Get("StopBits")
         txtUrlConcentrador.Text = System.Configuration.ConfigurationSettings.AppSettings.Get("URLConcentrador")
         ' Only the exact value "Sim" turns the option on.
-        cbGeraLog.Checked = If(System.Configuration.ConfigurationSettings.AppSettings.Get("GeraLog") = "Sim", True, False)
-        cbPermiteExecutarNovamente.Checked = If(System.Configuration.ConfigurationSettings.AppSettings.Get("PermiteExecutarNovamente") = "Sim", True, False)
+        cbGeraLog.Checked = System.Configuration.ConfigurationSettings.AppSettings.Get("GeraLog") = "Sim"
+        cbPermiteExecutarNovamente.Checked = System.Configuration.ConfigurationSettings.AppSettings.Get("PermiteExecutarNovamente") = "Sim"
         ' Timer.Interval rejects 0, so an empty or zero setting keeps the designer value of 50 ms.
         If Not txtTimer.Text = "" AndAlso Not txtTimer.Text = "0" Then Timer1.Interval = txtTimer.Text
     End Sub
