@@ -559,7 +559,7 @@ Public Class Principal
         If Not txtTimer.Text = "" AndAlso Not txtTimer.Text = "0" Then Timer1.Interval = txtTimer.Text
     End Sub
 
-    Private Sub frmLeituraQrCode_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+    Private Sub Principal_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
         ' The port is released on closing, including the close triggered by TimerClose.
         FechaPortaCOM()
     End Sub
