@@ -1,5 +1,5 @@
 ' Stand-in for Windows Script Host's WshShell (COM, IWshRuntimeLibrary), which can't be had here:
-' only the shortcut members that PriviNex and JalroDor call. A shortcut is a small text file.
+' only the shortcut members that PriviNex calls. A shortcut is a small text file.
 Public Class WshShell
     Public Function CreateShortcut(ByVal PathLink As String) As Object
         Return New IWshShortcut With {.FullName = PathLink}
