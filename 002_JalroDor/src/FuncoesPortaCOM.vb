@@ -28,7 +28,7 @@ Public Class FuncoesPortaCOM
             comPort.Open()
             ' Mono never raises DataReceived, so a background thread reads the port on every system.
             Dim leitura As New Threading.Thread(AddressOf LePorta) With {.IsBackground = True}
-            leitura.Start(comPort)
+            leitura.Start()
             Return True
         Catch
             Return False
@@ -39,11 +39,11 @@ Public Class FuncoesPortaCOM
         If comPort.IsOpen Then comPort.Close()
     End Sub
 
-    Private Sub LePorta(ByVal porta As Object)
+    Private Sub LePorta()
         Dim buffer(1023) As Byte
         Try
             Do
-                Dim lidos As Integer = porta.BaseStream.Read(buffer, 0, buffer.Length)
+                Dim lidos As Integer = comPort.BaseStream.Read(buffer, 0, buffer.Length)
                 If lidos = 0 Then Exit Do
                 Dim sHex As String = BitConverter.ToString(buffer, 0, lidos).Replace("-", "")
                 ' sLeitura is filled on the form's thread, where TextChanged takes and empties it.
